@@ -103,7 +103,7 @@ Public Class SwAddin
 
     Private addinID As Integer
     Private Const FormSettingFilename As String = "FormSettingFile.xml"
-    Private FormSettingFilePath As String
+    Private FormSettingFilePath As String = My.Application.Info.DirectoryPath & "\" & FormSettingFilename
 
 #Region "SOLIDWORKS アドインのメソッドの実装"
 
