@@ -649,9 +649,9 @@ Public Class CheckMassPropertyFrom
                         ' or no longer exist are only counted.
                         ResultList.Add(ResultStr.ToString)
 
-                        ' All documents in the session are closed after each file, so no part
-                        ' stays loaded while the next one opens.
-                        swApp.CloseAllDocuments(True)
+                        ' Only the part this run opened is closed, so no part stays loaded while
+                        ' the next one opens. A part that was already open stays open.
+                        If (OpenWarnings And SolidWorks.Interop.swconst.swFileLoadWarning_e.swFileLoadWarning_AlreadyOpen) = 0 Then swApp.CloseDoc(OpenFileName)
                     Finally
                         If swModel IsNot Nothing Then
                             Marshal.ReleaseComObject(swModel)

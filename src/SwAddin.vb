@@ -139,6 +139,7 @@ Public Class SwAddin
                 ' seconds, so the gap is at least 1 second. A missing value defaults to now,
                 ' which gives a gap of 0 and shows the message.
                 If (TimeCheck.TotalSeconds >= 0.5 And TimeCheck.TotalSeconds <= 30) Then
+                    keyword.Close()
                     Return False
                 End If
             End If
@@ -153,9 +154,12 @@ Public Class SwAddin
             ' The timestamp is written only after the modal message box is closed, so the
             ' 30-second window starts when the user dismisses it.
             If (keyword Is Nothing) Then
-                Microsoft.Win32.Registry.CurrentUser.CreateSubKey("Software\CKIT\BTKIT0010100SWCK2010").SetValue("99", Format(My.Computer.Clock.LocalTime, "yyyy'/'MM'/'dd HH':'mm':'ss"))
+                Using newKeyword As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.CurrentUser.CreateSubKey("Software\CKIT\BTKIT0010100SWCK2010")
+                    newKeyword.SetValue("99", Format(My.Computer.Clock.LocalTime, "yyyy'/'MM'/'dd HH':'mm':'ss"))
+                End Using
             Else
                 keyword.SetValue("99", Format(My.Computer.Clock.LocalTime, "yyyy'/'MM'/'dd HH':'mm':'ss"))
+                keyword.Close()
             End If
             Return False
         End If

@@ -32,7 +32,7 @@ Namespace SolidWorks.Interop.sldworks
         End Sub
 
         Private menuFrame As New Frame
-        Private openDocuments As New List(Of ModelDoc2)
+        Private openDocuments As New Dictionary(Of String, ModelDoc2)(StringComparer.OrdinalIgnoreCase)
 
         Public Property RevisionNumber As String
         Friend Property CallbackObject As Object
@@ -66,11 +66,18 @@ Namespace SolidWorks.Interop.sldworks
             DocumentsVisible = Visible
         End Sub
 
-        ''' <summary>Opens a stand-in part file; Nothing, with Errors set, when it can't be read as one.</summary>
+        ''' <summary>
+        ''' Opens a stand-in part file; Nothing, with Errors set, when it can't be read as one. A part
+        ''' that is open already is handed back as it is, with the AlreadyOpen warning.
+        ''' </summary>
         Public Function OpenDoc6(FileName As String, Type As Integer, Options As Integer, Configuration As String, ByRef Errors As Integer, ByRef Warnings As Integer) As ModelDoc2
             Dim values As New Dictionary(Of String, String)
             Errors = 0
             Warnings = 0
+            If openDocuments.ContainsKey(FileName) Then
+                Warnings = swconst.swFileLoadWarning_e.swFileLoadWarning_AlreadyOpen
+                Return openDocuments(FileName)
+            End If
             Try
                 For Each line As String In File.ReadAllLines(FileName, Encoding.UTF8)
                     If line.Trim() = "" Then Continue For
@@ -88,13 +95,16 @@ Namespace SolidWorks.Interop.sldworks
 
             Dim model As New ModelDoc2
             model.Values = values
-            openDocuments.Add(model)
+            openDocuments.Add(FileName, model)
             Return model
         End Function
 
-        Public Function CloseAllDocuments(IncludeUnsaved As Boolean) As Boolean
-            openDocuments.Clear()
-            Return True
+        Public Sub CloseDoc(Name As String)
+            openDocuments.Remove(Name)
+        End Sub
+
+        Public Function GetDocumentCount() As Integer
+            Return openDocuments.Count
         End Function
     End Class
 
@@ -267,6 +277,10 @@ Namespace SolidWorks.Interop.swconst
 
     Public Enum swOpenDocOptions_e
         swOpenDocOptions_Silent = 1
+    End Enum
+
+    Public Enum swFileLoadWarning_e
+        swFileLoadWarning_AlreadyOpen = 128
     End Enum
 End Namespace
 
