@@ -682,7 +682,7 @@ Public Class CheckMassPropertyFrom
     End Sub
 
     Private Sub BackgroundWorker1_ProgressChanged(ByVal sender As Object, ByVal e As System.ComponentModel.ProgressChangedEventArgs) Handles BackgroundWorker1.ProgressChanged
-        ProgressBar1.Value = CInt(e.ProgressPercentage.ToString())
+        ProgressBar1.Value = e.ProgressPercentage
         ' Example: Value 1 of 3 files gives 33.33, shown as 33%.
         ToolStripStatusLabel1.Text = Math.Round(ProgressBar1.Value * 100 / ProgressBar1.Maximum) & "%"
     End Sub
