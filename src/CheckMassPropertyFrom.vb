@@ -629,12 +629,12 @@ Public Class CheckMassPropertyFrom
             Dim FilePath As String = Path.GetDirectoryName(OpenFileName)
 
             'ファイルを開く
-            Dim swDocType As SolidWorks.Interop.swconst.swOpenDocOptions_e = SolidWorks.Interop.swconst.swOpenDocOptions_e.swOpenDocOptions_Silent
+            Dim swOpenOptions As SolidWorks.Interop.swconst.swOpenDocOptions_e = SolidWorks.Interop.swconst.swOpenDocOptions_e.swOpenDocOptions_Silent
             ' The file may have gone since the folder was listed, so it is checked again right
             ' before opening.
             If IO.File.Exists(OpenFileName) Then
                 'ファイル存在する場合、
-                Dim swModel As ModelDoc2 = swApp.OpenDoc6(OpenFileName, swFileType, swDocType, "", OpenErrors, OpenWarnings)
+                Dim swModel As ModelDoc2 = swApp.OpenDoc6(OpenFileName, swFileType, swOpenOptions, "", OpenErrors, OpenWarnings)
                 If swModel IsNot Nothing Then
                     ' An exception from GetMassProp or GetMassList leaves DoWork after swModel is
                     ' released. The run then ends through e.Error, and no rows reach the ListView.
