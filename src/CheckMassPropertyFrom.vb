@@ -344,7 +344,6 @@ Public Class CheckMassPropertyFrom
             MassPropCls.Volume = swMassPro.Volume
 
             '質量
-            Dim blnOverride As Boolean = swMassPro.OverrideMass
             MassPropCls.Mass = swMassPro.Mass
 
             '表面積
@@ -662,13 +661,11 @@ Public Class CheckMassPropertyFrom
                 Else
                     'ファイルを開けない場合
                     ResultStr.AppendCSVC(FileName).AppendCSVC(FilePath).Append(",,,,,,,").Append("ﾌｧｲﾙが開けない")
-                    Dim msgtext As String = ResultStr.ToString
                     OpenFileErrCount += 1
                 End If
             Else
                 'ファイル存在しない場合
                 ResultStr.AppendCSVC(FileName).AppendCSVC(FilePath).Append(",,,,,,,").Append("ﾌｧｲﾙがない")
-                Dim msgtext As String = ResultStr.ToString
                 NotExistsCount += 1
             End If
 

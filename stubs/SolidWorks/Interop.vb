@@ -205,7 +205,6 @@ Namespace SolidWorks.Interop.sldworks
 
         Friend Property Values As Dictionary(Of String, String)
         Public Property UseSystemUnits As Boolean = True
-        Public Property OverrideMass As Boolean
 
         Private Function Numbers(Name As String, Count As Integer) As Double()
             Dim result(Count - 1) As Double
