@@ -53,7 +53,7 @@ Public Class AddinTests
         For Each revision As String In {"31.0.0", "33.5.0"}
             Dim app As New SldWorks With {.RevisionNumber = revision}
             Assert.Empty(Answering(Sub() Assert.False(New SwAddin().ConnectToSW(app, 1))))
-            Assert.Equal(0, app.Frame.GetSubMenuCount(0, "コレクションキットR"))
+            Assert.Equal(0, app.Frame.GetSubMenuCount(swDocumentTypes_e.swDocNONE, "コレクションキットR"))
         Next
         Assert.Null(Registry.CurrentUser.OpenSubKey(VersionKey))
     End Sub
@@ -74,10 +74,10 @@ Public Class AddinTests
         Dim app As New SldWorks With {.RevisionNumber = "32.0.0"}
         addin.ConnectToSW(app, 1)
         ' The item the add-in adds behind the licence check.
-        app.AddMenuItem4(0, 1, "質量特性確認ツール@コレクションキットR", 0, "VelvoVo", "", "質量特性確認ツール", "")
+        app.AddMenuItem4(swDocumentTypes_e.swDocNONE, 1, "質量特性確認ツール@コレクションキットR", 0, "VelvoVo", "", "質量特性確認ツール", "")
 
         Assert.True(addin.DisconnectFromSW())
-        Assert.Equal(0, app.Frame.GetSubMenuCount(0, "コレクションキットR"))
+        Assert.Equal(0, app.Frame.GetSubMenuCount(swDocumentTypes_e.swDocNONE, "コレクションキットR"))
         Assert.Null(addin.SwApp)
     End Sub
 
